@@ -350,7 +350,7 @@ Partial Public Class FormMain
         ' Brings the form forward and lets the hidden loading panel repaint before any message
         ' box.
         Activate() : System.Windows.Forms.Application.DoEvents()
-        If Resultado <> VCKService.RppSts.noerror Then
+        If Resultado <> VCKService.RppSts.OK Then
             ShowErr(Resultado)
             Exit Sub
         End If
@@ -418,7 +418,7 @@ Partial Public Class FormMain
         Activate() : System.Windows.Forms.Application.DoEvents()
         m_CloseEnable = True
         B_Cancelar.Enabled = True
-        If Resultado <> VCKService.RppSts.noerror Then
+        If Resultado <> VCKService.RppSts.OK Then
             ShowErr(Resultado)
             Exit Sub
         End If
@@ -518,7 +518,7 @@ Partial Public Class FormMain
 
     Private Sub VCKService_OnReadFirmwaresEnd_Event(ByVal Resultado As VCKService.RppSts)
         Activate() : System.Windows.Forms.Application.DoEvents()
-        If Resultado <> VCKService.RppSts.noerror Then
+        If Resultado <> VCKService.RppSts.OK Then
             CL_Firmware.Hide()
             ShowErr(Resultado)
             Exit Sub
@@ -630,7 +630,7 @@ Partial Public Class FormMain
     ''' </summary>
     Private Sub VCKService_OnReadFirmwareEnd_Event(ByVal Resultado As VCKService.RppSts)
         Activate() : System.Windows.Forms.Application.DoEvents()
-        If Resultado <> VCKService.RppSts.noerror Then
+        If Resultado <> VCKService.RppSts.OK Then
             CL_Firmware.Hide()
             ShowErr(Resultado)
             Exit Sub
@@ -655,7 +655,7 @@ Partial Public Class FormMain
 
     Private Sub VCKService_OnProgramProgress(ByVal progreso As Int32)
         Try
-            L_Porcentaje.Text = progreso.ToString + "%"
+            Me.Invoke(New DOnProgramProgress(AddressOf VCKService_OnProgramProgress_Event), New Object() {progreso})
         Catch e As Exception
 
         End Try
@@ -725,7 +725,7 @@ Partial Public Class FormMain
         m_CloseEnable = True
         B_Cancelar.Enabled = True
         Activate() : System.Windows.Forms.Application.DoEvents()
-        If Resultado <> VCKService.RppSts.noerror Then
+        If Resultado <> VCKService.RppSts.OK Then
             ShowErr(Resultado)
             Exit Sub
         End If
@@ -778,7 +778,7 @@ Partial Public Class FormMain
     Private Sub ShowErr(ByVal Resultado As VCKService.RppSts)
         Dim Msg As String
         Select Case Resultado
-            Case VCKService.RppSts.ErrorRedVersionDesactualizada
+            Case VCKService.RppSts.ErrVersion
                 Dim URL As String = VCKService.GetURL
                 Dim Destino As System.Uri = Nothing
 
@@ -802,20 +802,20 @@ Partial Public Class FormMain
                 Close()
                 Exit Sub
 
-            Case VCKService.RppSts.ErrorEnRed_RedDesconocida,
-            VCKService.RppSts.ErrorEnRed_Protocolo,
-            VCKService.RppSts.ErrorEnRed_Respuesta,
-            VCKService.RppSts.ErrorEnRed_AbrirCanal,
-            VCKService.RppSts.ErrorEnRed_WriteURL,
-            VCKService.RppSts.ErrorEnRed_AbrirInternet,
-            VCKService.RppSts.ErrorEnRed_AbrirURL
+            Case VCKService.RppSts.ErrErrCode,
+            VCKService.RppSts.ErrIdent,
+            VCKService.RppSts.ErrChk,
+            VCKService.RppSts.ErrSend,
+            VCKService.RppSts.ErrRecv,
+            VCKService.RppSts.ErrFuccion,
+            VCKService.RppSts.ErrParametros,
+            VCKService.RppSts.ErrFctCode,
+            VCKService.RppSts.ErrFctLen
 
                 Msg = "Error de comunicación con el el centro de VibraCHECK Update"
 
-            Case VCKService.RppSts.ErrorEnRed,
-            VCKService.RppSts.ErrorRedSinAccesoAInternet,
-            VCKService.RppSts.ErrorRedSinTCP_IP,
-            VCKService.RppSts.ErrorRedDesconocida
+            Case VCKService.RppSts.ErrDns,
+            VCKService.RppSts.ErrConnect
 
                 Msg = "No se puede establecer la comunicación con el centro de VibraCHECK Update." + vbCrLf + vbCrLf + _
                     "Compruebe que su computadora tenga acceso a Internet." + vbCrLf + _
@@ -823,20 +823,20 @@ Partial Public Class FormMain
                     "la red en la que se encuentra conectado tiene restringido el acceso." + vbCrLf + _
                     "Intente la actualización de desde una red sin restricciones de acceso."
 
-            Case VCKService.RppSts.RedNoIniciada
+            Case VCKService.RppSts.ErrSocket
                 Msg = "No se puede iniciar la comunicación con el centro de VibraCHECK Update" + vbCrLf + _
                     "debido a un problema interno en su computadora." + vbCrLf + _
                     "Intente realizar la operación desde otra computadora."
 
-            Case VCKService.RppSts.ErrorDeLicencias_CargarLicencias
+            Case VCKService.RppSts.ErrLicenciasRead
                 Msg = "No se pudieron leer las licencias disponibles para el VibraCHECK."
-            Case VCKService.RppSts.ErrorDeLicencias_CargarLicenciaSeleccionada
+            Case VCKService.RppSts.ErrLicenciaSet
                 Msg = "No se pudo cargar la licencia seleccionada para el VibraCHECK."
-            Case VCKService.RppSts.ErrorDeFirmware_CargarFirmwares
+            Case VCKService.RppSts.ErrFirmwaresRead
                 Msg = "No se pudieron leer los firmwares disponibles para el VibraCHECK."
-            Case VCKService.RppSts.ErrorDeFirmware_DescargarFirmware
+            Case VCKService.RppSts.ErrFirmwareRead
                 Msg = "No se pudo descargar el firmware selecionado para el VibraCHECK"
-            Case VCKService.RppSts.ErrorDeFirmware_CargarFirmware
+            Case VCKService.RppSts.ErrFirmwareComit
                 Msg = "No se pudo concretar la actialización del firmware selecionado para el VibraCHECK"
         End Select
         MsgBox(Msg, MsgBoxStyle.Critical, RuleName + " (Error: " + CInt(Resultado).ToString + ")")

@@ -70,9 +70,12 @@ namespace Dalnolix.VibraCHECK.Entity
 		/// <summary>
 		/// Throws ArgumentOutOfRangeException when Index is out of range.
 		/// </summary>
-		public PrgHdr get_Item(int Index)
+		public PrgHdr this[int Index]
 		{
-		    return (PrgHdr) base.InnerList[Index];
+		    get
+		    {
+		        return (PrgHdr) base.InnerList[Index];
+		    }
 		}
 	}
 }

@@ -1,7 +1,9 @@
 using System;
 using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
+using System.Threading;
 using Dalnolix.VibraCHECK.Entity;
+using VCK.UDT.Service;
 
 namespace Dalnolix.VibraCHECK.Service
 {
@@ -65,6 +67,66 @@ namespace Dalnolix.VibraCHECK.Service
             {
                 return VCKService.m_Firmwares;
             }
+        }
+
+        /// <summary>
+        /// The last battery charge (%) and voltage (mV) that the device reported; both 0 when it
+        /// reported no battery data.
+        /// </summary>
+        public static int BatCarga
+        {
+            get
+            {
+                return Module.m_BatCarga;
+            }
+        }
+
+        public static int BatTension
+        {
+            get
+            {
+                return Module.m_BatTension;
+            }
+        }
+
+        /// <summary>
+        /// Starts Windows Sockets, the events and the three worker threads. A worker left from an
+        /// earlier Init is stopped first and the device it opened is closed, so OnConnected is
+        /// raised again for this one.
+        /// </summary>
+        public static unsafe void Init()
+        {
+            WSAData wsaData;
+            Module.WSAStartup(0x0202, &wsaData);
+            if (Module.m_Seccion == null)
+            {
+                Module.m_Seccion = (_RTL_CRITICAL_SECTION*) Marshal.AllocHGlobal(sizeof(_RTL_CRITICAL_SECTION)).ToPointer();
+                Module.InitializeCriticalSection(Module.m_Seccion);
+            }
+            else
+            {
+                Module.m_DoMotor = false;
+                Module.WaitForSingleObject(Module.m_FinishEvent, uint.MaxValue);
+                Module.VckCerrar();
+            }
+            Module.InitFinishEvent();
+            Module.InitPrgStrEvent();
+            Module.InitPrgEndEvent();
+            Module.InitRppStrEvent();
+            Module.InitRppEndEvent();
+            Module.m_DoMotor = true;
+            new Thread(() => Module.VCKMotorThread(null)) { IsBackground = true }.Start();
+            new Thread(() => Module.VCKPrgThread(null)) { IsBackground = true }.Start();
+            new Thread(() => Module.VCKRppThread(null)) { IsBackground = true }.Start();
+        }
+
+        /// <summary>
+        /// Tells the device to restart; it drops off, and the worker raises OnDisconnected.
+        /// </summary>
+        [return: MarshalAs(UnmanagedType.U1)]
+        public static bool Reset()
+        {
+            return Module.VckReset();
         }
 
         public static void End()
