@@ -8,7 +8,7 @@ Partial Public Class FormMain
     Private m_CerrarPorDesconexion As Boolean = False
     Private m_VckId As Entity.VckIdent
 
-    Private Declare Function FindWindow Lib "user32.dll" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Int32
+    Private Declare Function FindWindow Lib "user32.dll" Alias "FindWindowA" (<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpClassName As String, ByVal lpWindowName As String) As Int32
 
     Private Declare Function MessageBox Lib "user32.dll" Alias "MessageBoxA" (ByVal hWnd As Integer, ByVal Text As String, ByVal Caption As String, ByVal Type As Integer) As Integer
 

@@ -21,7 +21,7 @@
 #define FIRST_HANDLE 0x100
 
 enum kind { FREE, EVENT, PROCESS };
-struct object { enum kind kind; int manual, signalled; pid_t pid; int exited, exit_code; };
+struct object { enum kind kind; int manual, signalled; pid_t pid; int exited, exit_code, exit_code_pipe; };
 
 static struct object objects[MAX_HANDLES];
 static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
@@ -54,14 +54,15 @@ static void *add(struct object o)
 void *CreateEventA(void *attributes, int manual_reset, int initial_state, const char *name)
 {
     (void)attributes; (void)name;
-    struct object o = { EVENT, manual_reset, initial_state, 0, 0, 0 };
+    struct object o = { EVENT, manual_reset, initial_state, 0, 0, 0, -1 };
     return add(o);
 }
 
-/* Not a kernel32 call: shell32's ShellExecuteExA hands the child it started over here. */
-void *StubProcessHandle(pid_t pid)
+/* Not a kernel32 call: shell32's ShellExecuteExA hands the child it started over here, with
+   the pipe on which the child hands back its whole exit code. */
+void *StubProcessHandle(pid_t pid, int exit_code_pipe)
 {
-    struct object o = { PROCESS, 1, 0, pid, 0, 0 };
+    struct object o = { PROCESS, 1, 0, pid, 0, 0, exit_code_pipe };
     return add(o);
 }
 
@@ -77,15 +78,16 @@ int SetEvent(void *handle)
 /* With the lock held: a process is signalled once it has exited. */
 static int signalled(struct object *o)
 {
-    if (o->kind == PROCESS && !o->exited) {
-        int status;
-        if (waitpid(o->pid, &status, WNOHANG) == o->pid) {
-            o->exited = 1;
-            o->exit_code = WIFEXITED(status) ? WEXITSTATUS(status) : 1;
-        }
-        return o->exited;
+    if (o->kind == EVENT) return o->signalled;
+    int status;
+    if (!o->exited && waitpid(o->pid, &status, WNOHANG) == o->pid) {
+        int32_t code;
+        o->exited = 1;
+        o->exit_code = WIFEXITED(status) ? WEXITSTATUS(status) : 1;
+        if (read(o->exit_code_pipe, &code, sizeof code) == sizeof code) o->exit_code = code;
+        close(o->exit_code_pipe);
     }
-    return o->signalled;
+    return o->exited;
 }
 
 static int passed(const struct timespec *t)
@@ -179,6 +181,7 @@ int CloseHandle(void *handle)
 {
     pthread_mutex_lock(&lock);
     struct object *o = get(handle);
+    if (o && o->kind == PROCESS && !o->exited) close(o->exit_code_pipe);
     if (o) o->kind = FREE;
     else last_error = ERROR_INVALID_HANDLE;
     pthread_mutex_unlock(&lock);

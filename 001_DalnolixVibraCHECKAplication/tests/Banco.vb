@@ -1,0 +1,124 @@
+Imports System.Reflection
+Imports Dalnolix.VibraCHECK.Service
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The bench of a test: a copy of the device stand-in's data, plugged in, the update-centre
+''' stand-in listening where the settings point, and FormMain on a thread of its own, driven
+''' through its controls, with its message boxes read and answered.
+''' </summary>
+Public NotInheritable Class Banco
+    Implements IDisposable
+
+    Public Shared ReadOnly Carpeta As String = Path.GetDirectoryName(GetType(Banco).Assembly.Location)
+    Public Shared ReadOnly Raiz As String = Path.GetFullPath(Path.Combine(Carpeta, "..", "..", "..", "..", ".."))
+    Public ReadOnly Dispositivo As String = Path.GetTempFileName()
+    Public Form As FormMain
+    Private m_Centro As Process
+    Private m_Hilo As Thread
+
+    Public Sub New(Optional ByVal Centro As Boolean = True, Optional ByVal Datos As String = Nothing, Optional ByVal Compras As String = Nothing, Optional ByVal Dispositivo As String = "")
+        Dim SinManejadores As New VCKService()
+        File.WriteAllText(Me.Dispositivo, File.ReadAllText(Path.Combine(Raiz, "stubs", "device.conf")) + Dispositivo)
+        Environment.SetEnvironmentVariable("VCK_DEVICE", Me.Dispositivo)
+        If Not Centro Then Exit Sub
+        Dim Puerto As String = System.Configuration.ConfigurationManager.AppSettings("VckUpdatePort")
+        Dim Inicio As New ProcessStartInfo("python3", String.Join(" ", Path.Combine(Raiz, "stubs", "centre", "centre.py"),
+            If(Datos, Path.Combine(Raiz, "stubs", "centre", "centre.json")), Puerto, Compras))
+        Inicio.UseShellExecute = False
+        Inicio.RedirectStandardOutput = True
+        m_Centro = Process.Start(Inicio)
+        Assert.Equal("centre listening", m_Centro.StandardOutput.ReadLine())
+    End Sub
+
+    ''' <summary>
+    ''' Opens FormMain as Main does and waits until it shows the device connected.
+    ''' </summary>
+    Public Sub Abrir()
+        m_Hilo = New Thread(Sub()
+                                Form = New FormMain()
+                                Application.Run(Form)
+                            End Sub)
+        m_Hilo.SetApartmentState(ApartmentState.STA)
+        m_Hilo.Start()
+        Esperar(Function() Control(Of Button)("B_Siguiente").Enabled)
+    End Sub
+
+    Public Function Control(Of T)(ByVal Nombre As String) As T
+        Return CType(GetType(FormMain).GetProperty(Nombre, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), T)
+    End Function
+
+    ''' <summary>
+    ''' Runs on the form's thread without waiting, so that a message box it opens doesn't
+    ''' hold the test.
+    ''' </summary>
+    Public Sub EnUI(ByVal Accion As Action)
+        Form.BeginInvoke(Accion)
+    End Sub
+
+    Public Function Leer(Of T)(ByVal Funcion As Func(Of T)) As T
+        Return CType(Form.Invoke(Funcion), T)
+    End Function
+
+    Public Sub Pulsar(ByVal Boton As String)
+        EnUI(Sub() Control(Of Button)(Boton).PerformClick())
+    End Sub
+
+    Public Sub Esperar(ByVal Condicion As Func(Of Boolean))
+        Dim Limite As Date = Now.AddSeconds(30)
+        While Not (Form IsNot Nothing AndAlso Form.IsHandleCreated AndAlso Leer(Condicion))
+            Assert.True(Now < Limite, "timed out")
+            Thread.Sleep(50)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Waits for the next window of the type named, other than FormMain.
+    ''' </summary>
+    Public Shared Function Ventana(ByVal Tipo As String) As Form
+        Dim Limite As Date = Now.AddSeconds(30)
+        Do
+            For Each Abierta As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                If Abierta.GetType().Name = Tipo AndAlso Abierta.Visible Then Return Abierta
+            Next
+            Assert.True(Now < Limite, "no " + Tipo)
+            Thread.Sleep(50)
+        Loop
+    End Function
+
+    ''' <summary>
+    ''' Waits for a message box, answers it and returns its title and text.
+    ''' </summary>
+    Public Shared Function Mensaje(Optional ByVal Respuesta As DialogResult = DialogResult.OK) As String
+        Dim Caja As Form = Ventana("MessageBoxForm")
+        Dim Texto As String = Caja.Text + ": " + CStr(Caja.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Caja))
+        Caja.Invoke(Sub() Caja.DialogResult = Respuesta)
+        Return Texto
+    End Function
+
+    Public Function Cerrado() As Boolean
+        Return m_Hilo.Join(30000)
+    End Function
+
+    Public Function Dato(ByVal Clave As String) As String
+        For Each Linea As String In File.ReadAllLines(Dispositivo)
+            If Linea.StartsWith(Clave + "=") Then Return Linea.Substring(Clave.Length + 1)
+        Next
+        Return Nothing
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If m_Centro IsNot Nothing Then
+            m_Centro.Kill()
+            m_Centro.WaitForExit()
+        End If
+        If m_Hilo IsNot Nothing AndAlso m_Hilo.IsAlive Then
+            Form.Invoke(Sub() Application.ExitThread())
+            m_Hilo.Join()
+        End If
+        VCKService.End()
+        File.Delete(Dispositivo)
+        File.Delete(Dispositivo + ".img")
+    End Sub
+End Class
