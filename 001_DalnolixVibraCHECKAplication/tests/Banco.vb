@@ -16,11 +16,19 @@ Public NotInheritable Class Banco
     Public ReadOnly Dispositivo As String = Path.GetTempFileName()
     Public Form As FormMain
     Private m_Centro As Process
-    Private m_Hilo As Thread
+    Private ReadOnly m_Cerrado As New ManualResetEventSlim()
 
-    Public Sub New(Optional ByVal Centro As Boolean = True, Optional ByVal Datos As String = Nothing, Optional ByVal Compras As String = Nothing, Optional ByVal Dispositivo As String = "")
+    ''' <summary>
+    ''' Cambios are key=value lines, separated by ;, that replace the shipped device's.
+    ''' </summary>
+    Public Sub New(Optional ByVal Centro As Boolean = True, Optional ByVal Datos As String = Nothing, Optional ByVal Compras As String = Nothing, Optional ByVal Cambios As String = "")
         Dim SinManejadores As New VCKService()
-        File.WriteAllText(Me.Dispositivo, File.ReadAllText(Path.Combine(Raiz, "stubs", "device.conf")) + Dispositivo)
+        Dim Lineas As List(Of String) = File.ReadAllLines(Path.Combine(Raiz, "stubs", "device.conf")).ToList()
+        For Each Cambio As String In Cambios.Split({";"c}, StringSplitOptions.RemoveEmptyEntries)
+            Lineas.RemoveAll(Function(Linea) Linea.StartsWith(Cambio.Split("="c)(0) + "="))
+            Lineas.Add(Cambio)
+        Next
+        File.WriteAllLines(Me.Dispositivo, Lineas)
         Environment.SetEnvironmentVariable("VCK_DEVICE", Me.Dispositivo)
         If Not Centro Then Exit Sub
         Dim Puerto As String = System.Configuration.ConfigurationManager.AppSettings("VckUpdatePort")
@@ -33,20 +41,44 @@ Public NotInheritable Class Banco
     End Sub
 
     ''' <summary>
-    ''' Opens FormMain as Main does and waits until it shows the device connected.
+    ''' One thread runs the forms of every test, as the program runs its forms on one.
+    ''' </summary>
+    Private Shared ReadOnly Anfitrion As Control = IniciarUI()
+
+    Private Shared Function IniciarUI() As Control
+        ' Mono's X11 driver writes every X error, with its stack, to standard output, which
+        ' nothing reads while dotnet test builds, so that it fills and stops the forms.
+        Console.SetOut(TextWriter.Null)
+        Dim Listo As New ManualResetEventSlim()
+        Dim Creado As Control = Nothing
+        Dim Hilo As New Thread(Sub()
+                                   Creado = New Control()
+                                   Dim Handle As IntPtr = Creado.Handle
+                                   Listo.Set()
+                                   Application.Run()
+                               End Sub)
+        Hilo.SetApartmentState(ApartmentState.STA)
+        Hilo.IsBackground = True
+        Hilo.Start()
+        Listo.Wait()
+        Return Creado
+    End Function
+
+    ''' <summary>
+    ''' Opens FormMain and waits until it shows the device connected.
     ''' </summary>
     Public Sub Abrir()
-        m_Hilo = New Thread(Sub()
-                                Form = New FormMain()
-                                Application.Run(Form)
-                            End Sub)
-        m_Hilo.SetApartmentState(ApartmentState.STA)
-        m_Hilo.Start()
+        Anfitrion.Invoke(Sub()
+                             Form = New FormMain()
+                             AddHandler Form.FormClosed, Sub() m_Cerrado.Set()
+                             Form.Show()
+                         End Sub)
         Esperar(Function() Control(Of Button)("B_Siguiente").Enabled)
     End Sub
 
-    Public Function Control(Of T)(ByVal Nombre As String) As T
-        Return CType(GetType(FormMain).GetProperty(Nombre, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), T)
+    Public Function Control(Of T)(ByVal Nombre As String, Optional ByVal Ventana As Form = Nothing) As T
+        Ventana = If(Ventana, Form)
+        Return CType(Ventana.GetType().GetProperty(Nombre, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Ventana), T)
     End Function
 
     ''' <summary>
@@ -79,12 +111,15 @@ Public NotInheritable Class Banco
     Public Shared Function Ventana(ByVal Tipo As String) As Form
         Dim Limite As Date = Now.AddSeconds(30)
         Do
-            For Each Abierta As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                If Abierta.GetType().Name = Tipo AndAlso Abierta.Visible Then Return Abierta
-            Next
+            Dim Encontrada As Form = Abierta(Tipo)
+            If Encontrada IsNot Nothing Then Return Encontrada
             Assert.True(Now < Limite, "no " + Tipo)
             Thread.Sleep(50)
         Loop
+    End Function
+
+    Public Shared Function Abierta(ByVal Tipo As String) As Form
+        Return Application.OpenForms.Cast(Of Form)().ToArray().FirstOrDefault(Function(Ventana) Ventana.GetType().Name = Tipo AndAlso Ventana.Visible)
     End Function
 
     ''' <summary>
@@ -98,7 +133,7 @@ Public NotInheritable Class Banco
     End Function
 
     Public Function Cerrado() As Boolean
-        Return m_Hilo.Join(30000)
+        Return m_Cerrado.Wait(30000)
     End Function
 
     Public Function Dato(ByVal Clave As String) As String
@@ -113,9 +148,9 @@ Public NotInheritable Class Banco
             m_Centro.Kill()
             m_Centro.WaitForExit()
         End If
-        If m_Hilo IsNot Nothing AndAlso m_Hilo.IsAlive Then
-            Form.Invoke(Sub() Application.ExitThread())
-            m_Hilo.Join()
+        If Form IsNot Nothing AndAlso Not m_Cerrado.IsSet Then
+            Form.Invoke(Sub() Form.Close())
+            m_Cerrado.Wait(5000)
         End If
         VCKService.End()
         File.Delete(Dispositivo)
