@@ -9,6 +9,17 @@ Public Class WizardTests
         Banco.Esperar(Function() Banco.Control(Of Panel)("P_Seleccion").Visible)
     End Sub
 
+    ''' <summary>
+    ''' Opens the firmware panel and waits for the centre's two firmwares.
+    ''' </summary>
+    Private Shared Function Firmwares(ByVal Banco As Banco) As ListView
+        Seleccion(Banco)
+        Banco.Pulsar("B_Firmware")
+        Dim Lista As ListView = Banco.Control(Of ListView)("LV_Firmwares")
+        Banco.Esperar(Function() Lista.Items.Count = 2)
+        Return Lista
+    End Function
+
     <Theory>
     <InlineData("firmware_version=29", "No es posible actualizar este modelo de VibraCHECK", False)>
     <InlineData("battery_voltage=6999", "BAJAS BATERÍAS", False)>
@@ -61,10 +72,7 @@ Public Class WizardTests
     <Fact>
     Public Sub AFirmwareIsListedShownAndLoadedWithItsProgress()
         Using Banco As New Banco()
-            Seleccion(Banco)
-            Banco.Pulsar("B_Firmware")
-            Dim Lista As ListView = Banco.Control(Of ListView)("LV_Firmwares")
-            Banco.Esperar(Function() Lista.Items.Count = 2)
+            Dim Lista As ListView = Firmwares(Banco)
             Assert.Equal({"Versión 32" + vbCrLf + "Español", "Versión 32" + vbCrLf + "English"}, Banco.Leer(Function() Lista.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()))
 
             Banco.EnUI(Sub()
@@ -102,10 +110,7 @@ Public Class WizardTests
     <Fact>
     Public Sub ClosingDuringTheTransferAsksAndYesCancelsIt()
         Using Banco As New Banco()
-            Seleccion(Banco)
-            Banco.Pulsar("B_Firmware")
-            Dim Lista As ListView = Banco.Control(Of ListView)("LV_Firmwares")
-            Banco.Esperar(Function() Lista.Items.Count = 2)
+            Dim Lista As ListView = Firmwares(Banco)
             Banco.EnUI(Sub() Lista.Items(1).Selected = True)
             Banco.Pulsar("B_FirmwareCargar")
             Dim Porcentaje As Label = Banco.Control(Of Label)("L_Porcentaje")

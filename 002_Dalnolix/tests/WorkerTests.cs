@@ -116,7 +116,7 @@ namespace Dalnolix.Tests
             {
                 banco.Conectar();
                 Assert.Equal(VCKService.RppSts.OK, LeerLicencias());
-                Assert.Equal(0, VCKService.Licencias.Count);
+                Assert.Empty(VCKService.Licencias);
                 Assert.Equal(VCKService.RppSts.ErrLicenciaSet, Banco.Pedir(() => VCKService.SetLicencia(new VckLic()), h => VCKService.OnSetLicenciasEnd += r => h(r)));
                 Assert.Null(banco.Dato("licence_model"));
             }
