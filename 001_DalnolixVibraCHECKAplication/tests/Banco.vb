@@ -89,8 +89,18 @@ Public NotInheritable Class Banco
         Form.BeginInvoke(Accion)
     End Sub
 
+    ''' <summary>
+    ''' Runs on the form's thread and waits for the answer, within a bound: a call that
+    ''' reaches a window as it is destroyed is never answered under Mono.
+    ''' </summary>
+    Public Shared Function Leer(Of T)(ByVal Ventana As Control, ByVal Funcion As Func(Of T)) As T
+        Dim Llamada As IAsyncResult = Ventana.BeginInvoke(Funcion)
+        Assert.True(Llamada.AsyncWaitHandle.WaitOne(30000), "no answer from " + Ventana.Name)
+        Return CType(Ventana.EndInvoke(Llamada), T)
+    End Function
+
     Public Function Leer(Of T)(ByVal Funcion As Func(Of T)) As T
-        Return CType(Form.Invoke(Funcion), T)
+        Return Leer(Form, Funcion)
     End Function
 
     Public Sub Pulsar(ByVal Boton As String)
@@ -128,7 +138,12 @@ Public NotInheritable Class Banco
     Public Shared Function Mensaje(Optional ByVal Respuesta As DialogResult = DialogResult.OK) As String
         Dim Caja As Form = Ventana("MessageBoxForm")
         Dim Texto As String = Caja.Text + ": " + CStr(Caja.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Caja))
-        Caja.Invoke(Sub() Caja.DialogResult = Respuesta)
+        Caja.BeginInvoke(New Action(Sub() Caja.DialogResult = Respuesta))
+        Dim Limite As Date = Now.AddSeconds(30)
+        While Caja.Visible
+            Assert.True(Now < Limite, "the box stays")
+            Thread.Sleep(20)
+        End While
         Return Texto
     End Function
 
@@ -149,7 +164,7 @@ Public NotInheritable Class Banco
             m_Centro.WaitForExit()
         End If
         If Form IsNot Nothing AndAlso Not m_Cerrado.IsSet Then
-            Form.Invoke(Sub() Form.Close())
+            Form.BeginInvoke(New Action(AddressOf Form.Close))
             m_Cerrado.Wait(5000)
         End If
         VCKService.End()

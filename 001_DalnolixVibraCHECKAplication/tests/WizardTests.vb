@@ -83,8 +83,8 @@ Public Class WizardTests
             Dim Campos() As String = {"TB_FwNombre", "TB_FwVersion", "TB_FwIdioma", "TB_FwDescripcion", "TB_HwNombre", "TB_HwVersion"}
             Banco.Esperar(Function() Banco.Control(Of TextBox)("TB_HwVersion", Propiedades).Text <> "")
             Assert.Equal({"VCK-FW", "32", "Español", "Analizador de vibraciones, versión 32", "VCK-HW", "2"},
-                CType(Propiedades.Invoke(Function() Campos.Select(Function(c) Banco.Control(Of TextBox)(c, Propiedades).Text).ToArray()), String()))
-            Propiedades.Invoke(Sub() Propiedades.Close())
+                Banco.Leer(Propiedades, Function() Campos.Select(Function(c) Banco.Control(Of TextBox)(c, Propiedades).Text).ToArray()))
+            Propiedades.BeginInvoke(New Action(AddressOf Propiedades.Close))
 
             Banco.EnUI(Sub() Lista.SelectedItems.Clear())
             Banco.Pulsar("B_FirmwareCargar")
