@@ -99,7 +99,7 @@ namespace VCK.UDT.Service
 		    {
 		        byte[] fin = new byte[8];
 		        Buffer.BlockCopy(BitConverter.GetBytes(imagen.Length), 0, fin, 0, 4);
-		        Buffer.BlockCopy(BitConverter.GetBytes(Module.VckSuma32(imagen)), 0, fin, 4, 4);
+		        Buffer.BlockCopy(BitConverter.GetBytes(Module.VckSuma(imagen, imagen.Length)), 0, fin, 4, 4);
 		        if (Module.VckExchange(VckFinCmd, fin) != null)
 		        {
 		            resultado = 2;
@@ -122,7 +122,7 @@ namespace VCK.UDT.Service
 		    trama[2] = (byte) datos.Length;
 		    trama[3] = (byte) (datos.Length >> 8);
 		    Buffer.BlockCopy(datos, 0, trama, 4, datos.Length);
-		    trama[trama.Length - 1] = Module.VckSuma(trama, trama.Length - 1);
+		    trama[trama.Length - 1] = (byte) Module.VckSuma(trama, trama.Length - 1);
 		    byte[] cabecera = new byte[4];
 		    Module.EnterCriticalSection(Module.m_Seccion);
 		    try
@@ -162,22 +162,15 @@ namespace VCK.UDT.Service
 		    Module.LeaveCriticalSection(Module.m_Seccion);
 		}
 
-		internal static byte VckSuma(byte[] datos, int largo)
+		/// <summary>
+		/// The sum of the first Len bytes; a frame's checksum is its low byte.
+		/// </summary>
+		internal static int VckSuma(byte[] datos, int largo)
 		{
 		    int suma = 0;
 		    for (int i = 0; i < largo; i++)
 		    {
 		        suma += datos[i];
-		    }
-		    return (byte) suma;
-		}
-
-		private static int VckSuma32(byte[] datos)
-		{
-		    int suma = 0;
-		    foreach (byte b in datos)
-		    {
-		        suma += b;
 		    }
 		    return suma;
 		}
