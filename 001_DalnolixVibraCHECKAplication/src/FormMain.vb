@@ -113,8 +113,8 @@ Partial Public Class FormMain
                     CloseHandle(UAC_Info.hProcess)
                     If exit_code <> 0 Then ShowFwMsg(exit_code)
                 Else
-                    CloseHandle(UAC_Info.hProcess)
                     ShowFwMsg(1200, GetLastError)
+                    CloseHandle(UAC_Info.hProcess)
                 End If
             Else
                 ' GetLastError is read right after ShellExecuteEx fails, before another API
@@ -572,6 +572,7 @@ Partial Public Class FormMain
         Firmware = LV_Firmwares.SelectedItems(0)
         Frm = New Aplication.FormFirmware(Firmware.FirmwareHeader)
         Frm.ShowDialog()
+        Frm.Dispose()
 
     End Sub
 

@@ -188,10 +188,10 @@ namespace Dalnolix.VibraCHECK.Service
             {
                 return false;
             }
-            // The licence is passed to the worker by its position in the last list read, so
-            // ReadLicencias must have completed first; a licence not in that list gives an index
-            // of -1.
-            Module.m_LicenciaIndex = VCKService.m_Licencias.IndexOf(Value);
+            // The licence is passed to the worker by its position in the last list read; a
+            // licence not in that list, or no list read, gives an index of -1, which the end
+            // event reports as an error.
+            Module.m_LicenciaIndex = VCKService.m_Licencias == null ? -1 : VCKService.m_Licencias.IndexOf(Value);
             Module.m_RppFunction = 2;
             Module.SetEvent(Module.m_RppStrEvent);
             return true;
@@ -220,8 +220,8 @@ namespace Dalnolix.VibraCHECK.Service
                 return false;
             }
             // The firmware is chosen by its position in the list from the last ReadFirmwares; an
-            // entry not in that list gives an index of -1.
-            Module.m_FirmwareIndex = VCKService.m_Firmwares.IndexOf(Value);
+            // entry not in that list, or no list read, gives an index of -1.
+            Module.m_FirmwareIndex = VCKService.m_Firmwares == null ? -1 : VCKService.m_Firmwares.IndexOf(Value);
             Module.m_RppFunction = 4;
             Module.SetEvent(Module.m_RppStrEvent);
             return true;
