@@ -216,12 +216,7 @@ namespace VCK.UDT.Service
 		        Module.VckPoner(t + 82, VckClienteVersion);
 		        Module.VckPoner(t + 86, indice);
 		        int largo = VckRppCabecera + VckRppDatos;
-		        int suma = 0;
-		        for (int i = 0; i < largo; i++)
-		        {
-		            suma += t[i];
-		        }
-		        t[largo] = (byte) suma;
+		        t[largo] = (byte) Module.VckSuma(t, largo);
 		        if (Module.send(s, trama, largo + 1, 0) != largo + 1)
 		        {
 		            return (int) VCKService.RppSts.ErrSend;
@@ -265,16 +260,7 @@ namespace VCK.UDT.Service
 		        {
 		            return (int) VCKService.RppSts.ErrRecv;
 		        }
-		        int suma = 0;
-		        for (int i = 0; i < VckRppCabecera; i++)
-		        {
-		            suma += (byte) cabecera[i];
-		        }
-		        for (int i = 0; i < largo; i++)
-		        {
-		            suma += (byte) cuerpo[i];
-		        }
-		        if ((byte) cuerpo[largo] != (byte) suma)
+		        if ((byte) cuerpo[largo] != (byte) (Module.VckSuma((byte*) cabecera, VckRppCabecera) + Module.VckSuma((byte*) cuerpo, (int) largo)))
 		        {
 		            return (int) VCKService.RppSts.ErrChk;
 		        }

@@ -165,7 +165,15 @@ namespace VCK.UDT.Service
 		/// <summary>
 		/// The sum of the first Len bytes; a frame's checksum is its low byte.
 		/// </summary>
-		internal static int VckSuma(byte[] datos, int largo)
+		internal static unsafe int VckSuma(byte[] datos, int largo)
+		{
+		    fixed (byte* p = datos)
+		    {
+		        return Module.VckSuma(p, largo);
+		    }
+		}
+
+		internal static unsafe int VckSuma(byte* datos, int largo)
 		{
 		    int suma = 0;
 		    for (int i = 0; i < largo; i++)
