@@ -6,7 +6,7 @@
 set -u
 cd "$(dirname "$0")/.." || exit 1
 dotnet build -v q -nologo Dalnolix.sln >/dev/null || exit 1
-program=001_DalnolixVibraCHECKAplication/src/bin/Debug/net48/DalnolixVibraCHECKAplication.exe
+program=DalnolixVibraCHECKAplication/src/bin/Debug/net48/DalnolixVibraCHECKAplication.exe
 port=$(sed -n 's/.*key="VckUpdatePort" value="\([0-9]*\)".*/\1/p' "$program.config")
 export VCK_DEVICE=${VCK_DEVICE:-/tmp/vck-device.conf}
 cp stubs/device.conf "$VCK_DEVICE"
