@@ -131,7 +131,7 @@ namespace Dalnolix.Tests
             {
                 banco.Conectar();
                 Assert.Equal(VCKService.RppSts.OK, LeerLicencias());
-                VckLic licencia = VCKService.Licencias.get_Item(0);
+                VckLic licencia = VCKService.Licencias[0];
                 Assert.Equal(new object[] { 1, VckLic.TipoDeLicencia.Temporal, new DateTime(2027, 6, 30), 2, "VCK 200 Pro" },
                     new object[] { VCKService.Licencias.Count, licencia.Licencia, licencia.FechaDeVencimiento, licencia.CantidadDeCanales, licencia.NombreDelModelo });
                 Assert.Equal(VCKService.RppSts.OK, Banco.Pedir(() => VCKService.SetLicencia(licencia), h => VCKService.OnSetLicenciasEnd += r => h(r)));

@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using VCK.UDT.Service;
 
 namespace Dalnolix.VibraCHECK.Entity
 {
@@ -69,9 +68,12 @@ namespace Dalnolix.VibraCHECK.Entity
         /// <summary>
         /// Throws ArgumentOutOfRangeException when Index is outside 0 to Count - 1.
         /// </summary>
-        public VckLic get_Item(int Index)
+        public VckLic this[int Index]
         {
-            return (VckLic) base.InnerList[Index];
+            get
+            {
+                return (VckLic) base.InnerList[Index];
+            }
         }
     }
 }
