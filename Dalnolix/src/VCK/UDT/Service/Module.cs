@@ -1,85 +1,80 @@
 using System;
-using System.Runtime.CompilerServices;
 using System.Security;
-using Microsoft.VisualC;
 using System.Runtime.InteropServices;
-using VCK.UDT.Service;
 
 namespace VCK.UDT.Service
 {
 	internal partial class Module
 	{
-		// Methods
-		[method: MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		[DllImport("Ws2_32", ExactSpelling=true, CallingConvention=CallingConvention.Winapi), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe int recv(uint p0, sbyte* p1, int p2, int p3);
-		[DllImport("Ws2_32", ExactSpelling=true, CallingConvention=CallingConvention.Winapi), MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe int send(uint p0, sbyte* p1, int p2, int p3);
-		[SuppressUnmanagedCodeSecurity, DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern unsafe int connect(uint p0, sockaddr* p1, int p2);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity, DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true)]
-		public static extern int closesocket(uint p0);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity, DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true)]
-		public static extern unsafe int setsockopt(uint p0, int p1, int p2, sbyte* p3, int p4);
-		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity, MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern uint socket(int p0, int p1, int p2);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity, DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true)]
-		public static extern ushort htons(ushort p0);
-		[DllImport("Ws2_32", ExactSpelling=true, CallingConvention=CallingConvention.Winapi), SuppressUnmanagedCodeSecurity, MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern unsafe hostent* gethostbyname(sbyte* p0);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity, DllImport("msvcrt", CallingConvention=CallingConvention.Cdecl, ExactSpelling=true)]
-		public static extern unsafe sbyte* strncpy(sbyte* p0, sbyte* p1, uint p2);
-		[DllImport("ftd2xx", ExactSpelling=true, CallingConvention=CallingConvention.StdCall), SuppressUnmanagedCodeSecurity, MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern unsafe uint FT_Read(void* p0, void* p1, uint p2, uint* p3);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe uint FT_Write(void* p0, void* p1, uint p2, uint* p3);
-		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe void LeaveCriticalSection(_RTL_CRITICAL_SECTION* p0);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe void EnterCriticalSection(_RTL_CRITICAL_SECTION* p0);
-		[SuppressUnmanagedCodeSecurity, DllImport("msvcrt", ExactSpelling=true, CallingConvention=CallingConvention.Cdecl), MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern unsafe int memcmp(void* p0, void* p1, uint p2);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe int recv(uint s, sbyte* buf, int len, int flags);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe int send(uint s, sbyte* buf, int len, int flags);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe int connect(uint s, sockaddr* name, int namelen);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern int closesocket(uint s);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe int setsockopt(uint s, int level, int optname, sbyte* optval, int optlen);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern uint socket(int af, int type, int protocol);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern ushort htons(ushort hostshort);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe hostent* gethostbyname(sbyte* name);
+		[DllImport("msvcrt", CallingConvention=CallingConvention.Cdecl, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe sbyte* strncpy(sbyte* dest, sbyte* src, uint count);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_Read(void* ftHandle, void* lpBuffer, uint dwBytesToRead, uint* lpdwBytesReturned);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_Write(void* ftHandle, void* lpBuffer, uint dwBytesToWrite, uint* lpdwBytesWritten);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe void LeaveCriticalSection(_RTL_CRITICAL_SECTION* lpCriticalSection);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe void EnterCriticalSection(_RTL_CRITICAL_SECTION* lpCriticalSection);
+		[DllImport("msvcrt", CallingConvention=CallingConvention.Cdecl, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe int memcmp(void* buf1, void* buf2, uint count);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
 		public static extern int WSACleanup();
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe int SetEvent(void* p0);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe uint WaitForSingleObject(void* p0, uint p1);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity, DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true)]
-		public static extern void Sleep(uint p0);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity, DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true)]
-		public static extern unsafe uint FT_SetUSBParameters(void* p0, uint p1, uint p2);
-		[DllImport("ftd2xx", ExactSpelling=true, CallingConvention=CallingConvention.StdCall), SuppressUnmanagedCodeSecurity, MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern unsafe uint FT_SetLatencyTimer(void* p0, byte p1);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("ftd2xx", ExactSpelling=true, CallingConvention=CallingConvention.StdCall), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe uint FT_SetTimeouts(void* p0, uint p1, uint p2);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe uint FT_SetDataCharacteristics(void* p0, byte p1, byte p2, byte p3);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity, DllImport("ftd2xx", ExactSpelling=true, CallingConvention=CallingConvention.StdCall)]
-		public static extern unsafe uint FT_Close(void* p0);
-		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity, MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern unsafe uint FT_SetBaudRate(void* p0, uint p1);
-		[SuppressUnmanagedCodeSecurity, DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern unsafe uint FT_Open(int p0, void** p1);
-		[DllImport("kernel32", ExactSpelling=true, CallingConvention=CallingConvention.Winapi), MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe uint SignalObjectAndWait(void* p0, void* p1, uint p2, int p3);
-		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity]
-		public static extern uint ntohl(uint p0);
-		[MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe int SetThreadPriority(void* p0, int p1);
-		[DllImport("kernel32", ExactSpelling=true, CallingConvention=CallingConvention.Winapi), SuppressUnmanagedCodeSecurity, MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
-		public static extern unsafe void InitializeCriticalSection(_RTL_CRITICAL_SECTION* p0);
-		[DllImport("Ws2_32", ExactSpelling=true, CallingConvention=CallingConvention.Winapi), MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), SuppressUnmanagedCodeSecurity]
-		public static extern unsafe int WSAStartup(ushort p0, WSAData* p1);
-		[SuppressUnmanagedCodeSecurity, MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)), DllImport("kernel32", ExactSpelling=true, CallingConvention=CallingConvention.Winapi)]
-		public static extern unsafe void* CreateEventA(_SECURITY_ATTRIBUTES* p0, int p1, int p2, sbyte* p3);
-		[DllImport("kernel32", ExactSpelling=true, CallingConvention=CallingConvention.Winapi), SuppressUnmanagedCodeSecurity, MethodImpl((MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged))]
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe int SetEvent(void* hEvent);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint WaitForSingleObject(void* hHandle, uint dwMilliseconds);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern void Sleep(uint dwMilliseconds);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_SetUSBParameters(void* ftHandle, uint dwInTransferSize, uint dwOutTransferSize);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_SetLatencyTimer(void* ftHandle, byte ucTimer);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_SetTimeouts(void* ftHandle, uint dwReadTimeout, uint dwWriteTimeout);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_SetDataCharacteristics(void* ftHandle, byte uWordLength, byte uStopBits, byte uParity);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_Close(void* ftHandle);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_SetBaudRate(void* ftHandle, uint dwBaudRate);
+		[DllImport("ftd2xx", CallingConvention=CallingConvention.StdCall, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint FT_Open(int iDevice, void** pHandle);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe uint SignalObjectAndWait(void* hObjectToSignal, void* hObjectToWaitOn, uint dwMilliseconds, int bAlertable);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern uint ntohl(uint netlong);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe int SetThreadPriority(void* hThread, int nPriority);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe void InitializeCriticalSection(_RTL_CRITICAL_SECTION* lpCriticalSection);
+		[DllImport("Ws2_32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe int WSAStartup(ushort wVersionRequested, WSAData* lpWSAData);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
+		public static extern unsafe void* CreateEventA(_SECURITY_ATTRIBUTES* lpEventAttributes, int bManualReset, int bInitialState, sbyte* lpName);
+		[DllImport("kernel32", CallingConvention=CallingConvention.Winapi, ExactSpelling=true), SuppressUnmanagedCodeSecurity]
 		public static extern unsafe int v(void* p0, uint p1, void* p2);
 		public static unsafe void InitFinishEvent()
 		{
 		    // Auto-reset event, created unsignalled. VCKMotorThread sets it once when the motor
 		    // loop ends, so a waiter wakes only after the thread exits.
-		    Module.m_FinishEvent = Module.CreateEventA(unchecked((_SECURITY_ATTRIBUTES*) 0), 0, 0, unchecked((sbyte*) 0));
+		    Module.m_FinishEvent = Module.CreateEventA(null, 0, 0, null);
 		}
 
 		/// <summary>
@@ -88,7 +83,7 @@ namespace VCK.UDT.Service
 		/// </summary>
 		public static unsafe void InitPrgStrEvent()
 		{
-		    Module.m_PrgStrEvent = Module.CreateEventA(unchecked((_SECURITY_ATTRIBUTES*) 0), 0, 0, unchecked((sbyte*) 0));
+		    Module.m_PrgStrEvent = Module.CreateEventA(null, 0, 0, null);
 		}
 
 		/// <summary>
@@ -97,7 +92,7 @@ namespace VCK.UDT.Service
 		/// </summary>
 		public static unsafe void InitPrgEndEvent()
 		{
-		    Module.m_PrgEndEvent = Module.CreateEventA(unchecked((_SECURITY_ATTRIBUTES*) 0), 0, 0, unchecked((sbyte*) 0));
+		    Module.m_PrgEndEvent = Module.CreateEventA(null, 0, 0, null);
 		}
 
 		/// <summary>
@@ -105,28 +100,28 @@ namespace VCK.UDT.Service
 		/// </summary>
 		public static unsafe void InitRppStrEvent()
 		{
-		    Module.m_RppStrEvent = Module.CreateEventA(unchecked((_SECURITY_ATTRIBUTES*) 0), 0, 0, unchecked((sbyte*) 0));
+		    Module.m_RppStrEvent = Module.CreateEventA(null, 0, 0, null);
 		}
 
 		public static unsafe void InitRppEndEvent()
 		{
 		    // Unlike the other events this one starts signalled (third argument 1), so the first
 		    // wait on it returns at once, before any report cycle has run.
-		    Module.m_RppEndEvent = Module.CreateEventA(unchecked((_SECURITY_ATTRIBUTES*) 0), 0, 1, unchecked((sbyte*) 0));
+		    Module.m_RppEndEvent = Module.CreateEventA(null, 0, 1, null);
 		}
 
 		/// <summary>
-		/// Copies at most Len bytes of the ANSI form of Scr into Dest. strncpy writes no terminator
+		/// Copies at most Len bytes of the ANSI form of Src into Dest. strncpy writes no terminator
 		/// when the source has Len or more bytes, so Dest must be terminated by the caller in that
 		/// case.
 		/// </summary>
-		public static unsafe void Stringcpy(sbyte* Dest, string Scr, int Len)
+		public static unsafe void Stringcpy(sbyte* Dest, string Src, int Len)
 		{
 		    // The HGlobal copy is freed right after the copy, so Dest must not keep a pointer into
 		    // it.
-		    IntPtr ansiScr = Marshal.StringToHGlobalAnsi(Scr);
-		    Module.strncpy(Dest, (sbyte*) ansiScr.ToPointer(), (uint) Len);
-		    Marshal.FreeHGlobal(ansiScr);
+		    IntPtr ansiSrc = Marshal.StringToHGlobalAnsi(Src);
+		    Module.strncpy(Dest, (sbyte*) ansiSrc.ToPointer(), (uint) Len);
+		    Marshal.FreeHGlobal(ansiSrc);
 		}
 
 		/// <summary>
