@@ -1,5 +1,3 @@
-using VCK.UDT.Service;
-
 namespace Dalnolix.VibraCHECK.Entity
 {
 	/// <summary>

@@ -1,5 +1,4 @@
 using System.Collections;
-using VCK.UDT.Service;
 using System;
 
 namespace Dalnolix.VibraCHECK.Entity

@@ -1,4 +1,3 @@
-using VCK.UDT.Service;
 using System;
 
 namespace Dalnolix.VibraCHECK.Entity

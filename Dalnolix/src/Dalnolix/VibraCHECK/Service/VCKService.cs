@@ -38,7 +38,6 @@ namespace Dalnolix.VibraCHECK.Service
         /// </summary>
         public static bool Conectado
         {
-            [return: MarshalAs(UnmanagedType.U1)]
             get
             {
                 return Module.m_Conectado;
@@ -123,7 +122,6 @@ namespace Dalnolix.VibraCHECK.Service
         /// <summary>
         /// Tells the device to restart; it drops off, and the worker raises OnDisconnected.
         /// </summary>
-        [return: MarshalAs(UnmanagedType.U1)]
         public static bool Reset()
         {
             return Module.VckReset();
@@ -137,7 +135,6 @@ namespace Dalnolix.VibraCHECK.Service
             Module.WSACleanup();
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool FirmwareLoadInit()
         {
             // A zero-timeout wait tests whether the end event is signalled without blocking;
@@ -161,7 +158,6 @@ namespace Dalnolix.VibraCHECK.Service
             Module.m_PrgCancel = true;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool ReadLicencias()
         {
             // All five request methods share the same end and start events, so only one of reading
@@ -181,7 +177,6 @@ namespace Dalnolix.VibraCHECK.Service
             return true;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool SetLicencia(VckLic Value)
         {
             if (Module.WaitForSingleObject(Module.m_RppEndEvent, 0) != 0)
@@ -197,7 +192,6 @@ namespace Dalnolix.VibraCHECK.Service
             return true;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool ReadFirmwares()
         {
             if (Module.WaitForSingleObject(Module.m_RppEndEvent, 0) != 0)
@@ -212,7 +206,6 @@ namespace Dalnolix.VibraCHECK.Service
             return true;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool ReadFirmware(PrgHdr Value)
         {
             if (Module.WaitForSingleObject(Module.m_RppEndEvent, 0) != 0)
@@ -227,7 +220,6 @@ namespace Dalnolix.VibraCHECK.Service
             return true;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool SetFirmware()
         {
             if (Module.WaitForSingleObject(Module.m_RppEndEvent, 0) != 0)
