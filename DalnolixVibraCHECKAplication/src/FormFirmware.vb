@@ -24,7 +24,7 @@ Public Class FormFirmware
     ''' Runs once before first display; values are copied, so later header changes are not
     ''' shown.
     ''' </summary>
-    Private Sub FormArchivo_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormFirmware_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         TB_FwNombre.Text = m_FwHdr.PrgName
         TB_FwVersion.Text = m_FwHdr.PrgVersion.ToString
         TB_FwIdioma.Text = m_FwHdr.PrgIdioma

@@ -668,7 +668,7 @@ Partial Public Class FormMain
 
     Private m_FirmwareCancel As Boolean = False
 
-    Private Delegate Sub OnProgramEnd(ByVal resultado As Integer)
+    Private Delegate Sub DOnProgramEnd(ByVal resultado As Integer)
 
     Private Sub VCKService_OnProgramEnd(ByVal resultado As Int32)
         Try
@@ -678,7 +678,7 @@ Partial Public Class FormMain
                 ' lock keeps this read consistent with the write in FormMain_Closing.
                 If m_FirmwareCancel Then resultado = -1
             End SyncLock
-            Me.Invoke(New OnProgramEnd(AddressOf VCKService_OnProgramEnd_Event), New Object() {resultado})
+            Me.Invoke(New DOnProgramEnd(AddressOf VCKService_OnProgramEnd_Event), New Object() {resultado})
         Catch e As Exception
         End Try
     End Sub
