@@ -132,11 +132,11 @@ namespace VCK.UDT.Service
 		    for (int i = 0, p = 4; i < cantidad; i++, p += VckFirmwareLargo)
 		    {
 		        PrgHdr firmware = new PrgHdr();
-		        firmware.SetPrgName(Module.VckTexto(datos, p, 32));
+		        firmware.SetPrgName(Module.VckTexto(datos, p, VckNombre));
 		        firmware.SetPrgVersion((datos[p + 32] << 8) | datos[p + 33]);
 		        firmware.SetPrgIdioma(Module.VckTexto(datos, p + 34, 16));
 		        firmware.SetPrgDescription(Module.VckTexto(datos, p + 50, 64));
-		        firmware.SetHdwName(Module.VckTexto(datos, p + 114, 32));
+		        firmware.SetHdwName(Module.VckTexto(datos, p + 114, VckNombre));
 		        firmware.SetHdwVersion((datos[p + 146] << 8) | datos[p + 147]);
 		        firmwares.Add(firmware);
 		    }

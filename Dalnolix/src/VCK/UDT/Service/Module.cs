@@ -106,7 +106,7 @@ namespace VCK.UDT.Service
 		public static unsafe void InitRppEndEvent()
 		{
 		    // Unlike the other events this one starts signalled (third argument 1), so the first
-		    // wait on it returns at once, before any report cycle has run.
+		    // wait on it returns at once, before any request has run.
 		    Module.m_RppEndEvent = Module.CreateEventA(null, 0, 1, null);
 		}
 
@@ -180,8 +180,9 @@ namespace VCK.UDT.Service
 		}
 
 		/// <summary>
-		/// Thread body for report cycles. It waits without limit for m_RppStrEvent and runs one
-		/// VCKRppMotor per signal. Unlike VCKPrgThread, it never signals an end event itself.
+		/// Thread body for the update-centre requests. It waits without limit for m_RppStrEvent and
+		/// runs one VCKRppMotor per signal. Unlike VCKPrgThread, it never signals an end event
+		/// itself.
 		/// </summary>
 		public static unsafe void VCKRppThread(void* param)
 		{
